@@ -203,7 +203,7 @@ Public Class Launcher
 
         Dim lncfg As WebStoreLauncherConfig = New WebStoreLauncherConfig()
 
-        Dim config As String = WebCodeStoreLauncher.WRequest("https://launcher.store.example/launcherinfo.dat", "GET", "")
+        Dim config As String = WebCodeStoreLauncher.WRequest(ConfigurationManager.AppSettings("LauncherInfoURL"), "GET", "")
         Try
             If (Not String.IsNullOrEmpty(config)) Then
                 Dim cfg As String() = config.Split(vbNewLine)
