@@ -5,13 +5,15 @@
 ''' and a browser stand-in on PATH that writes down the pages it is asked for
 ''' </summary>
 Public Class LauncherTests
+    Implements IDisposable
 
     Private Shared ReadOnly SystemPath As String = Environment.GetEnvironmentVariable("PATH")
 
+    Private ReadOnly folder As String
     Private ReadOnly openedPages As String
 
     Public Sub New()
-        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "StoreLauncherTests" & Guid.NewGuid().ToString("N"))
+        folder = IO.Path.Combine(IO.Path.GetTempPath(), "StoreLauncherTests" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
 
         IO.Directory.CreateDirectory(folder)
@@ -20,6 +22,10 @@ Public Class LauncherTests
         IO.File.WriteAllText(browser, "#!/bin/sh" & vbLf & "echo ""$*"" >> """ & openedPages & """" & vbLf)
         Process.Start("chmod", "+x " & browser).WaitForExit()
         Environment.SetEnvironmentVariable("PATH", folder & ":" & SystemPath)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(folder, True)
     End Sub
 
     Private Shared Function ShowLauncher() As Launcher
@@ -156,6 +162,7 @@ Public Class LauncherTests
     Public Sub TermsLinkAndLogoOpenTheirPages()
         Using form As Launcher = ShowLauncher()
             Click(form.lblAgreeLink, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(form.lblAgreeLink.Links(0)))
+            Assert.Equal({"https://wholesale.store.example/hp/pages/?id=user-agreement"}, WaitForOpenedPages(1))
             Click(form.PictureBox1, "OnClick", EventArgs.Empty)
             Assert.Equal({"https://wholesale.store.example/hp/pages/?id=user-agreement", "https://wholesale.store.example/hp/"}, WaitForOpenedPages(2))
             form.Close()
