@@ -143,7 +143,7 @@ Public Class Launcher
         'Start the store login background process
         pbWait.Visible = True
         If (Not StoreLoginWorker.IsBusy) Then
-            StoreLoginWorker.RunWorkerAsync()
+            StoreLoginWorker.RunWorkerAsync({username, password})
         End If
 
 
@@ -160,16 +160,16 @@ Public Class Launcher
             'Security Point: This clears the login token
             _storelogintoken = ""
 
-            Dim username As String = Me.txtUsername.Text.Trim()
-            Dim password As String = Me.txtPassword.Text.Trim()
+            Dim username As String = e.Argument(0)
+            Dim password As String = e.Argument(1)
             Dim loginToken As String = wb.GetLoginTokenFromStore(username, password, _serialkey)
 
             If (String.IsNullOrEmpty(loginToken)) Then
-                MessageBox.Show("Communication Error: Login Token not found", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                e.Result = "Communication Error: Login Token not found"
                 Exit Sub
             End If
             If (Not loginToken.Contains("LOGIN_")) Then
-                MessageBox.Show("Communication Error: Unable to fetch Login Token", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                e.Result = "Communication Error: Unable to fetch Login Token"
                 Exit Sub
             End If
 
@@ -178,12 +178,17 @@ Public Class Launcher
 
 
         Catch ex As Exception
-            MessageBox.Show("Communication Error: " + ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            e.Result = "Communication Error: " + ex.Message
         End Try
     End Sub
 
     Private Sub StoreLoginAttempt_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles StoreLoginWorker.RunWorkerCompleted
         pbWait.Visible = False
+
+        'Show the error that the login attempt ended with
+        If (e.Result IsNot Nothing) Then
+            MessageBox.Show(e.Result, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
 
         'The login token validation was successful and a store login token has been obtained
         If (Not String.IsNullOrEmpty(_storelogintoken)) Then
@@ -387,6 +392,8 @@ Public Class Launcher
     Private Sub updateLoginButtonBackgroundColor()
 
         If (String.IsNullOrEmpty(Me.txtUsername.Text) Or String.IsNullOrEmpty(Me.txtPassword.Text)) Then
+            Me.btnLogin.BackColor = _loginBackColor
+            Me.btnLogin.ForeColor = _loginForeColor
             Exit Sub
         End If
 

@@ -70,6 +70,11 @@ Public Class WebCodeStoreLauncher
             Dim pwd As String = xpathnode_it.Current.Value
             If Not String.IsNullOrEmpty(pwd) Then
                 settingsData.Remove("password")
+                Try
+                    pwd = Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(pwd), Nothing, DataProtectionScope.CurrentUser))
+                Catch ex As Exception
+                    'A password that an earlier launcher saved in plain text is read as it is, and saved protected at closing
+                End Try
                 settingsData.Add("password", pwd.ToString)
             End If
         End If
@@ -89,7 +94,7 @@ Public Class WebCodeStoreLauncher
     Public Sub SaveSettingsData(u As String, p As String, agreed As String)
         Dim xml As String = "<userdata>"
         xml = xml & "<username>" & System.Security.SecurityElement.Escape(u) & "</username>"
-        xml = xml & "<password>" & System.Security.SecurityElement.Escape(p) & "</password>"
+        xml = xml & "<password>" & Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(p), Nothing, DataProtectionScope.CurrentUser)) & "</password>"
         xml = xml & "<agreed>" & System.Security.SecurityElement.Escape(agreed) & "</agreed>"
         xml = xml & "</userdata>"
 
@@ -134,8 +139,8 @@ Public Class WebCodeStoreLauncher
                 Dim formData As New Collections.Specialized.NameValueCollection
 
                 formData.Add("do", "login")
-                formData.Add("u", Convert.ToBase64String(ASCIIEncoding.ASCII.GetBytes(loginusername)))
-                formData.Add("p", Convert.ToBase64String(ASCIIEncoding.ASCII.GetBytes(loginpassword)))
+                formData.Add("u", Convert.ToBase64String(Encoding.UTF8.GetBytes(loginusername)))
+                formData.Add("p", Convert.ToBase64String(Encoding.UTF8.GetBytes(loginpassword)))
                 formData.Add("s", userserialkey)
                 formData.Add("v", GetLauncherVersion())
 
@@ -309,12 +314,12 @@ Public Class WebCodeStoreLauncher
                 dataStream.Close()
             End If
 
-            Dim hwresponse As Net.HttpWebResponse = CType(hwrequest.GetResponse(), Net.HttpWebResponse)
-            If hwresponse.StatusCode = Net.HttpStatusCode.OK Then
-                Dim responseStream As IO.StreamReader = New IO.StreamReader(hwresponse.GetResponseStream())
-                responseData = responseStream.ReadToEnd()
-            End If
-            hwresponse.Close()
+            Using hwresponse As Net.HttpWebResponse = CType(hwrequest.GetResponse(), Net.HttpWebResponse)
+                If hwresponse.StatusCode = Net.HttpStatusCode.OK Then
+                    Dim responseStream As IO.StreamReader = New IO.StreamReader(hwresponse.GetResponseStream())
+                    responseData = responseStream.ReadToEnd()
+                End If
+            End Using
         Catch e As Exception
             responseData = "Error: " & e.Message
         End Try

@@ -44,8 +44,8 @@ Module StoreServer
         Dim form = Web.HttpUtility.ParseQueryString(body)
         Dim account As String
         Try
-            account = Encoding.ASCII.GetString(Convert.FromBase64String(form("u"))) & ":" &
-                      Encoding.ASCII.GetString(Convert.FromBase64String(form("p")))
+            account = Encoding.UTF8.GetString(Convert.FromBase64String(form("u"))) & ":" &
+                      Encoding.UTF8.GetString(Convert.FromBase64String(form("p")))
         Catch ex As Exception
             Return "ERROR: malformed login request"
         End Try

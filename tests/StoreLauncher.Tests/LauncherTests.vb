@@ -71,6 +71,8 @@ Public Class LauncherTests
             form.chkAgree.Checked = True
             form.Close()
         End Using
+        Dim saved As String = IO.File.ReadAllText(IO.Path.Combine(folder, "StoreLauncher", WebCodeStoreLauncher.SETTINGS_FILE))
+        Assert.DoesNotContain(Security.SecurityElement.Escape("p<&>ss"), saved)
         Using form As Launcher = ShowLauncher()
             Assert.Equal("alice01", form.txtUsername.Text)
             Assert.Equal("p<&>ss", form.txtPassword.Text)
