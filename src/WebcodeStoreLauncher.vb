@@ -290,7 +290,7 @@ Public Class WebCodeStoreLauncher
     Public Shared Function WRequest(ByVal URL As String, ByVal method As String, ByVal POSTdata As String) As String
         Dim responseData As String = ""
         Try
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf WReq_AcceptAllCertifications
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf WReq_AcceptValidCertificates
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
 
             Dim hwrequest As Net.HttpWebRequest = CType(Net.HttpWebRequest.Create(URL), HttpWebRequest)
@@ -327,7 +327,7 @@ Public Class WebCodeStoreLauncher
         Return responseData
     End Function
 
-    Public Shared Function WReq_AcceptAllCertifications(ByVal sender As Object, ByVal certification As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
+    Public Shared Function WReq_AcceptValidCertificates(ByVal sender As Object, ByVal certificate As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
         Return sslPolicyErrors = SslPolicyErrors.None
     End Function
 End Class
