@@ -193,8 +193,7 @@ Public Class Launcher
         'The login token validation was successful and a store login token has been obtained
         If (Not String.IsNullOrEmpty(_storelogintoken)) Then
             'Create the login token URL with the auth token and launch in the browser
-            Dim loginToken As String = _storelogintoken
-            Dim authUrl As String = "https://wholesale.store.example/hp/login/LoginExternal.jsp?ltoken=" + loginToken
+            Dim authUrl As String = "https://wholesale.store.example/hp/login/LoginExternal.jsp?ltoken=" + _storelogintoken
             wb.OpenLinkInBrowser(authUrl)
         End If
 

@@ -22,9 +22,9 @@ Public Class WebCodeStoreLauncher
 
     Public Function GetSystemSerialKey() As String
         Dim s As New Text.StringBuilder
-        s.Append(Environment.UserName.ToString())
+        s.Append(Environment.UserName)
         s.Append(Environment.OSVersion.ToString())
-        s.Append(Environment.MachineName.ToString())
+        s.Append(Environment.MachineName)
         Return GetSHA1Hash(s.ToString())
     End Function
 
@@ -61,7 +61,7 @@ Public Class WebCodeStoreLauncher
             Dim username As String = xpathnode_it.Current.Value
             If Not String.IsNullOrEmpty(username) Then
                 settingsData.Remove("username")
-                settingsData.Add("username", username.ToString)
+                settingsData.Add("username", username)
             End If
         End If
 
@@ -75,7 +75,7 @@ Public Class WebCodeStoreLauncher
                 Catch ex As Exception
                     'A password that an earlier launcher saved in plain text is read as it is, and saved protected at closing
                 End Try
-                settingsData.Add("password", pwd.ToString)
+                settingsData.Add("password", pwd)
             End If
         End If
 
@@ -84,7 +84,7 @@ Public Class WebCodeStoreLauncher
             Dim agreed As String = xpathnode_it.Current.Value
             If Not String.IsNullOrEmpty(agreed) Then
                 settingsData.Remove("agreed")
-                settingsData.Add("agreed", agreed.ToString)
+                settingsData.Add("agreed", agreed)
             End If
         End If
 
@@ -162,9 +162,7 @@ Public Class WebCodeStoreLauncher
 
     Public Shared Function RemoveWhitespace(fullString As String) As String
         ' removes all whitespace characters including newlines.
-        Dim txt As String
-        txt = fullString
-        Return New String(txt.Where(Function(x) Not Char.IsWhiteSpace(x)).ToArray)
+        Return New String(fullString.Where(Function(x) Not Char.IsWhiteSpace(x)).ToArray)
     End Function
 
     Public Sub OpenLinkInBrowser(url As String)
@@ -268,7 +266,7 @@ Public Class WebCodeStoreLauncher
 
     Public Function IsAlphaNumeric(strToCheck As String) As Boolean
         Dim objAlphaPattern As New Regex("[^a-zA-Z0-9]")
-        Return If(objAlphaPattern.IsMatch(strToCheck), False, True)
+        Return Not objAlphaPattern.IsMatch(strToCheck)
     End Function
 
 
