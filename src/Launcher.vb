@@ -268,7 +268,7 @@ Public Class Launcher
                 'Check if update message needs to be shown
                 Dim gversion As String = lncfg.lversion
                 If (Not String.IsNullOrEmpty(gversion)) Then
-                    If (Not gversion.ToLower().Equals("v7".ToLower())) Then
+                    If (Not gversion.ToLower().Equals(wb.GetLauncherVersion().ToLower())) Then
                         ShowUpdateLabelMessage()
                     End If
                 End If
