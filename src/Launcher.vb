@@ -266,9 +266,9 @@ Public Class Launcher
                 End If
 
                 'Check if update message needs to be shown
-                Dim gversion As String = lncfg.lversion
-                If (Not String.IsNullOrEmpty(gversion)) Then
-                    If (Not gversion.ToLower().Equals(wb.GetLauncherVersion().ToLower())) Then
+                Dim configVersion As String = lncfg.lversion
+                If (Not String.IsNullOrEmpty(configVersion)) Then
+                    If (Not configVersion.ToLower().Equals(wb.GetLauncherVersion().ToLower())) Then
                         ShowUpdateLabelMessage()
                     End If
                 End If
